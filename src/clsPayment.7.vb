@@ -124,7 +124,7 @@ Partial Public Class clsPayment
 
                     With pdvPaymentDtl(i)
                         ' Only the settings '味數' and '用量' change the amount. Any other setting
-                        ' leaves the line untouched.
+                        ' leaves the amount untouched; the subtotal follows the amount either way.
                         Select Case pdvPayment.Table.Select(pdvPayment.RowFilter & " and payItem_type_tc = '附加藥費'")(0)("payItem_herb_cost_setting_tc")
                             Case "味數"
                                 .Item("payDtl_prepaid_amt") = 0
@@ -132,13 +132,13 @@ Partial Public Class clsPayment
                             Case "用量"
                                 .Item("payDtl_prepaid_amt") = 0
                                 .Item("payDtl_amt") = GetAdditionalQtyPresCost(iGrpID, iHerbCostItem, pdvPresList.Table, pdvPresDetail.Table, dtPresPay, pdvItemList)
-
-                                If .Item("payDtl_formula").ToString.IndexOf("*") > -1 Then
-                                    .Item("payDtl_subtotal") = Format(.Item("payDtl_amt").ToString * .Item("payDtl_val"), sCostDoubleFormat)
-                                ElseIf .Item("payDtl_formula").ToString.IndexOf("-") > -1 Then
-                                    .Item("payDtl_subtotal") = Format(.Item("payDtl_amt") - .Item("payDtl_val"), sCostDoubleFormat)
-                                End If
                         End Select
+
+                        If .Item("payDtl_formula").ToString.IndexOf("*") > -1 Then
+                            .Item("payDtl_subtotal") = Format(.Item("payDtl_amt").ToString * .Item("payDtl_val"), sCostDoubleFormat)
+                        ElseIf .Item("payDtl_formula").ToString.IndexOf("-") > -1 Then
+                            .Item("payDtl_subtotal") = Format(.Item("payDtl_amt") - .Item("payDtl_val"), sCostDoubleFormat)
+                        End If
                     End With
                 Next
 
