@@ -6,14 +6,10 @@ Namespace Global.DLL_Error_Log
     ''' extra text, to ErrorLog.txt beside the program.
     ''' </summary>
     Public Class clsErrorLog
-        Public Shared sLogFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ErrorLog.txt")
+        Private Shared ReadOnly sLogFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ErrorLog.txt")
 
         Public Sub errLog(ByVal ex As Exception, ByVal psText As String)
-            Try
-                File.AppendAllText(sLogFile, String.Format("[{0:yyyy/MM/dd HH:mm:ss}] {1}{2}{3}{2}", Now, psText, Environment.NewLine, ex))
-            Catch
-                ' A log that cannot be written must not stop the caller.
-            End Try
+            File.AppendAllText(sLogFile, String.Format("[{0:yyyy/MM/dd HH:mm:ss}] {1}{2}{3}{2}", Now, psText, Environment.NewLine, ex))
         End Sub
     End Class
 End Namespace

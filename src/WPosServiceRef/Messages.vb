@@ -1,4 +1,4 @@
-' WCF message contracts for the WPos ASMX service (http://tempuri.org/), as a service reference generator emits them.
+' WCF message contracts of the WPos ASMX service (http://tempuri.org/), in the form Reference.vb and the stand-in use them.
 Imports System.Runtime.Serialization
 Imports System.ServiceModel
 
@@ -8,11 +8,6 @@ Namespace WPosServiceRef
     Partial Public Class NewOrderRequest
         <MessageBodyMemberAttribute(Name:="NewOrder", [Namespace]:="http://tempuri.org/", Order:=0)>  _
         Public Body As NewOrderRequestBody
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal Body As NewOrderRequestBody)
-            Me.Body = Body
-        End Sub
     End Class
 
     <DataContractAttribute([Namespace]:="http://tempuri.org/")>  _
@@ -29,16 +24,6 @@ Namespace WPosServiceRef
         Public attach As String
         <DataMemberAttribute(Order:=5)>  _
         Public post_type As Integer
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal device_en As String, ByVal out_trade_no As String, ByVal body As String, ByVal total_fee As Double, ByVal attach As String, ByVal post_type As Integer)
-            Me.device_en = device_en
-            Me.out_trade_no = out_trade_no
-            Me.body = body
-            Me.total_fee = total_fee
-            Me.attach = attach
-            Me.post_type = post_type
-        End Sub
     End Class
 
     <MessageContractAttribute(IsWrapped:=False)>  _
@@ -67,11 +52,6 @@ Namespace WPosServiceRef
     Partial Public Class testNewOrderRequest
         <MessageBodyMemberAttribute(Name:="testNewOrder", [Namespace]:="http://tempuri.org/", Order:=0)>  _
         Public Body As testNewOrderRequestBody
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal Body As testNewOrderRequestBody)
-            Me.Body = Body
-        End Sub
     End Class
 
     <DataContractAttribute([Namespace]:="http://tempuri.org/")>  _
@@ -88,16 +68,6 @@ Namespace WPosServiceRef
         Public attach As String
         <DataMemberAttribute(Order:=5)>  _
         Public post_type As Integer
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal device_en As String, ByVal out_trade_no As String, ByVal body As String, ByVal total_fee As Double, ByVal attach As String, ByVal post_type As Integer)
-            Me.device_en = device_en
-            Me.out_trade_no = out_trade_no
-            Me.body = body
-            Me.total_fee = total_fee
-            Me.attach = attach
-            Me.post_type = post_type
-        End Sub
     End Class
 
     <MessageContractAttribute(IsWrapped:=False)>  _
@@ -126,11 +96,6 @@ Namespace WPosServiceRef
     Partial Public Class refundRequest
         <MessageBodyMemberAttribute(Name:="refund", [Namespace]:="http://tempuri.org/", Order:=0)>  _
         Public Body As refundRequestBody
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal Body As refundRequestBody)
-            Me.Body = Body
-        End Sub
     End Class
 
     <DataContractAttribute([Namespace]:="http://tempuri.org/")>  _
@@ -141,13 +106,6 @@ Namespace WPosServiceRef
         Public out_trade_no As String
         <DataMemberAttribute(Order:=2)>  _
         Public post_type As Integer
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal device_en As String, ByVal out_trade_no As String, ByVal post_type As Integer)
-            Me.device_en = device_en
-            Me.out_trade_no = out_trade_no
-            Me.post_type = post_type
-        End Sub
     End Class
 
     <MessageContractAttribute(IsWrapped:=False)>  _
@@ -176,11 +134,6 @@ Namespace WPosServiceRef
     Partial Public Class notifyRequest
         <MessageBodyMemberAttribute(Name:="notify", [Namespace]:="http://tempuri.org/", Order:=0)>  _
         Public Body As notifyRequestBody
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal Body As notifyRequestBody)
-            Me.Body = Body
-        End Sub
     End Class
 
     <DataContractAttribute([Namespace]:="http://tempuri.org/")>  _
@@ -189,12 +142,6 @@ Namespace WPosServiceRef
         Public device_ens As String
         <DataMemberAttribute(EmitDefaultValue:=False, Order:=1)>  _
         Public data As String
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal device_ens As String, ByVal data As String)
-            Me.device_ens = device_ens
-            Me.data = data
-        End Sub
     End Class
 
     <MessageContractAttribute(IsWrapped:=False)>  _
@@ -223,22 +170,12 @@ Namespace WPosServiceRef
     Partial Public Class queryRequest
         <MessageBodyMemberAttribute(Name:="query", [Namespace]:="http://tempuri.org/", Order:=0)>  _
         Public Body As queryRequestBody
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal Body As queryRequestBody)
-            Me.Body = Body
-        End Sub
     End Class
 
     <DataContractAttribute([Namespace]:="http://tempuri.org/")>  _
     Partial Public Class queryRequestBody
         <DataMemberAttribute(EmitDefaultValue:=False, Order:=0)>  _
         Public out_trade_no As String
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal out_trade_no As String)
-            Me.out_trade_no = out_trade_no
-        End Sub
     End Class
 
     <MessageContractAttribute(IsWrapped:=False)>  _

@@ -22,24 +22,23 @@ Public Class PosService
         Return Orders.Find(Function(o) o.TradeNo = no)
     End Function
 
-    Private Shared Function Record(b As NewOrderRequestBody) As String
+    Private Shared Function Record(device As String, no As String, body As String, fee As Double, attach As String, postType As Integer) As String
         SyncLock Orders
-            If Find(b.out_trade_no) IsNot Nothing Then Return "FAIL: duplicate out_trade_no"
-            If Not (b.total_fee > 0) Then Return "FAIL: total_fee must be above 0"
-            Orders.Add(New Order With {.Device = b.device_en, .TradeNo = b.out_trade_no, .Body = b.body,
-                .Fee = b.total_fee, .Attach = b.attach, .PostType = b.post_type, .State = "PAID"})
+            If Find(no) IsNot Nothing Then Return "FAIL: duplicate out_trade_no"
+            If Not (fee > 0) Then Return "FAIL: total_fee must be above 0"
+            Orders.Add(New Order With {.Device = device, .TradeNo = no, .Body = body, .Fee = fee, .Attach = attach, .PostType = postType, .State = "PAID"})
             Return "SUCCESS"
         End SyncLock
     End Function
 
     Public Function NewOrder(request As NewOrderRequest) As NewOrderResponse Implements PosServiceSoap.NewOrder
-        Return New NewOrderResponse(New NewOrderResponseBody(Record(request.Body)))
+        Dim b = request.Body
+        Return New NewOrderResponse(New NewOrderResponseBody(Record(b.device_en, b.out_trade_no, b.body, b.total_fee, b.attach, b.post_type)))
     End Function
 
     Public Function testNewOrder(request As testNewOrderRequest) As testNewOrderResponse Implements PosServiceSoap.testNewOrder
         Dim b = request.Body
-        Dim r = Record(New NewOrderRequestBody(b.device_en, b.out_trade_no, b.body, b.total_fee, b.attach, b.post_type))
-        Return New testNewOrderResponse(New testNewOrderResponseBody(r))
+        Return New testNewOrderResponse(New testNewOrderResponseBody(Record(b.device_en, b.out_trade_no, b.body, b.total_fee, b.attach, b.post_type)))
     End Function
 
     Public Function refund(request As refundRequest) As refundResponse Implements PosServiceSoap.refund
