@@ -249,10 +249,10 @@ Partial Public Class clsPayment
                         End If
                         If pdvPayList.Select("payGrp_id = '" & dr.Item("payGrp_id") & "' AND payItem_id = '" & dr.Item("payItem_id") & "'").Length > 0 Then
                             ' Only lines whose item is of type '藥費' with herb cost setting
-                            ' '配藥價' take part. For each such line, the tax on the amount from
-                            ' CalExcludedAmt is added.
+                            ' '配藥價' take part. CalExcludedAmt covers every prescription, so the
+                            ' tax on it is taken once, however many such lines there are.
                             If pdvPayList.Select("payGrp_id = '" & dr.Item("payGrp_id") & "' AND payItem_id = '" & dr.Item("payItem_id") & "'")(0).Item("payItem_type_tc") = "藥費" AndAlso pdvPayList.Select("payGrp_id = '" & dr.Item("payGrp_id") & "' AND payItem_id = '" & dr.Item("payItem_id") & "'")(0).Item("payItem_herb_cost_setting_tc") = "配藥價" Then
-                                dTaxExcludedAmt += dRounding(CalExcludedAmt(uvdtPresList, uvdtPresDtl, pdtItemList) * pdTaxRate / 100, False)
+                                dTaxExcludedAmt = dRounding(CalExcludedAmt(uvdtPresList, uvdtPresDtl, pdtItemList) * pdTaxRate / 100, False)
                                 plblTaxExcludedAmt.Text = Format(dRounding(dTaxExcludedAmt, False), sCostDoubleFormat)
                             End If
                         End If
@@ -406,10 +406,10 @@ Partial Public Class clsPayment
         Try
             Dim uiDay As Integer = 0
             For Each drpl As DataRow In pdtPresList.Rows
-                If pdtPresDtl.Rows.Count > 0 Then
-                    ' Only the first detail row's presDtl_dispense is read, so the same flag
-                    ' decides for every prescription. An empty detail table yields 0.
-                    If pdtPresDtl.Rows(0).Item("presDtl_dispense") = 0 Then
+                If pdtPresDtl.Select("pres_id = '" & drpl.Item("pres_id") & "'").Length > 0 Then
+                    ' Each prescription is judged by the presDtl_dispense of its own first
+                    ' detail row. A prescription without detail rows adds no days.
+                    If pdtPresDtl.Select("pres_id = '" & drpl.Item("pres_id") & "'")(0).Item("presDtl_dispense") = 0 Then
                         Continue For
                     End If
 
@@ -428,10 +428,10 @@ Partial Public Class clsPayment
         Try
             Dim uiDay As Integer = 0
             For Each drpl As DataRow In pdtPresList.Rows
-                If pdtPresDtl.Rows.Count > 0 Then
-                    ' This counts the days that GetGrdPresDayAmt skips: those where the first
-                    ' detail row's flag is 0.
-                    If pdtPresDtl.Rows(0).Item("presDtl_dispense") = 0 Then
+                If pdtPresDtl.Select("pres_id = '" & drpl.Item("pres_id") & "'").Length > 0 Then
+                    ' This counts the days that GetGrdPresDayAmt skips: those where the
+                    ' prescription's first detail row's flag is 0.
+                    If pdtPresDtl.Select("pres_id = '" & drpl.Item("pres_id") & "'")(0).Item("presDtl_dispense") = 0 Then
 
                         uiDay += drpl.Item("pres_day")
                     Else
@@ -471,10 +471,11 @@ Partial Public Class clsPayment
         Try
             Dim uiDay As Integer = 0
             If Not pdtPresList Is Nothing Then
-                ' An empty ID sums pres_day over all prescriptions. Otherwise it takes the
-                ' first match's days, or 0 when none match.
+                ' An empty ID sums pres_day over all prescriptions not deleted. Otherwise it
+                ' takes the first match's days, or 0 when none match.
                 If psPresID = "" Then
                     For Each drpl As DataRow In pdtPresList.Rows
+                        If drpl.RowState = DataRowState.Deleted Then Continue For
                         uiDay += drpl.Item("pres_day")
                     Next
                 Else

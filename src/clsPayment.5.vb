@@ -132,6 +132,7 @@ Partial Public Class clsPayment
 
         '判斷有無濃縮藥及草藥 '若有, 則不計算
         For Each dr As DataRow In pdtPresList.Rows
+            If dr.RowState = DataRowState.Deleted Then Continue For
             If pdtPresDtl.Select("pres_id = '" & dr("pres_id") & "' AND presDtl_dispense = '0' ").Length > 0 AndAlso _
                 pdtPresDtl.Select("pres_id = '" & dr("pres_id") & "' AND presDtl_dispense = '1' ").Length > 0 Then
                 Select Case msLang
@@ -150,6 +151,7 @@ Partial Public Class clsPayment
         Dim dPresCost As Double = 0
 
         For Each dr As DataRow In pdtPresList.Rows
+            If dr.RowState = DataRowState.Deleted Then Continue For
             dPresRawNetWeight = 0
             dActualNetWeight = 0
 
@@ -206,6 +208,7 @@ Partial Public Class clsPayment
 
         '原來計算方法
         For Each dr As DataRow In pdtPresList.Rows
+            If dr.RowState = DataRowState.Deleted Then Continue For
             '濃縮藥
             If CDbl(getPresPayVal(pdtPresPay, piPayGrpID, 6, 1, "no_of_item_active")) = 1 Then
                 Dim dMaxItem As Double = CDbl(getPresPayVal(pdtPresPay, piPayGrpID, 6, 1, "no_of_item"))
@@ -245,6 +248,7 @@ Partial Public Class clsPayment
 
         '原來計算方法
         For Each dr As DataRow In pdtPresList.Rows
+            If dr.RowState = DataRowState.Deleted Then Continue For
             '濃縮藥
             If CDbl(getPresPayVal(pdtPresPay, piPayGrpID, 7, 1, "max_qty_active")) = 1 Then
                 Dim dMaxQty As Double = CDbl(getPresPayVal(pdtPresPay, piPayGrpID, 7, 1, "max_qty"))

@@ -110,6 +110,11 @@ Partial Public Class clsPayment
         Dim WildcardList As New ArrayList
 
         For Each r As DataRow In pdtPresList.Rows
+            ' Deleted prescriptions and those with no detail rows are skipped, as in
+            ' GetPresDailyCost, because the herb lookup below indexes the first match.
+            If r.RowState = DataRowState.Deleted OrElse pdtPresDetail.Select("pres_id = '" & r("pres_id") & "'").Length = 0 Then
+                Continue For
+            End If
             'Account For Wildcard
             sherb_id = (pdtPresDetail.Select("pres_id = '" & r("pres_id") & "'"))(0).Item("herb_id")
 
@@ -158,7 +163,15 @@ Partial Public Class clsPayment
             sherb_id = (pdtPresDetail.Select("pres_id = '" & r("pres_id") & "'"))(0).Item("herb_id")
             ' The herb type comes from the first detail row only, and it chooses the rate for the
             ' whole prescription: type 1 uses herbCostSet_type 1, anything else uses type 0.
-            If pdtItemList.Select("herb_id = '" & sherb_id & "'")(0).Item("herb_type") = 1 Then
+            ' Without an item list, or with the herb missing from it, the row's dispense flag
+            ' (1 granule, 0 raw) gives the type.
+            Dim iHerbType As Integer
+            If Not pdtItemList Is Nothing AndAlso pdtItemList.Select("herb_id = '" & sherb_id & "'").Length > 0 Then
+                iHerbType = pdtItemList.Select("herb_id = '" & sherb_id & "'")(0).Item("herb_type")
+            Else
+                iHerbType = pdtPresDetail.Select("pres_id = '" & r("pres_id") & "'")(0).Item("presDtl_dispense")
+            End If
+            If iHerbType = 1 Then
                 If pdtPresPay.Select("payGrp_id = '" & piPayGrpID & "' AND herbCostItem_id = '" & piMethodID & "'AND herbCostSet_type = '1'").Length > 0 Then
                     dSum += pdtPresPay.Select("payGrp_id = '" & piPayGrpID & "' AND herbCostItem_id = '" & piMethodID & "'AND herbCostSet_type = '1'")(0).Item("herbCostSet_val") * GetPresDay(pdtPresList, r("pres_id")) * GetDispAtSite(pdtPresList, r("pres_id").ToString)
                 End If

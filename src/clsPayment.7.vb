@@ -85,10 +85,9 @@ Partial Public Class clsPayment
 
                 pdvPaymentDtl.RowFilter = "payDtl_type = '額外藥費'"
                 For i As Integer = 0 To pdvPaymentDtl.Count - 1
-                    ' Every '額外藥費' line needs at least one '診金連藥費' row in the payment table.
-                    ' Without one, indexing (0) throws and the outer Catch stops the
-                    ' recalculation.
-                    Dim iHerbMaxDay As Integer = pdvPayment.Table.Select("payItem_type_tc = '診金連藥費'")(0)("payItem_herb_day").ToString
+                    ' The herb days of the first '診金連藥費' row, or 0 when the payment table has none.
+                    Dim iHerbMaxDay As Integer = 0
+                    If pdvPayment.Table.Select("payItem_type_tc = '診金連藥費'").Length > 0 Then iHerbMaxDay = pdvPayment.Table.Select("payItem_type_tc = '診金連藥費'")(0)("payItem_herb_day").ToString
                     pdvPayment.RowFilter = "payGrp_id = '" & pdvPaymentDtl(i)("payGrp_id") & "' and payItem_id = '" & pdvPaymentDtl(i)("payItem_id") & "' " _
                         & "and payItem_type_en <> 'Package' "
                     If pdvPayment.Count > 0 Then
@@ -308,7 +307,7 @@ Partial Public Class clsPayment
     Public Function UpdatePaymentColumnByPayId(ByRef dbSave As Database, ByVal psPayNo As String, ByVal colName As String, ByVal piPayStatus As String) As Boolean
         Try
 
-            dbSave.bExNonQuery(clsSQL.UpdatePaymentColValue(psPayNo, colName, piPayStatus), True, "", "tcma")
+            If Not dbSave.bExNonQuery(clsSQL.UpdatePaymentColValue(psPayNo, colName, piPayStatus), True, "", "tcma") Then Return False
             Return True
         Catch ex As Exception
             Return False

@@ -8,9 +8,11 @@ Partial Public Class clsPayment
                              , ByVal psCreateBy As String, ByVal pdtCreateDt As Date _
                              , ByRef dbSave As Database) As Boolean
         Dim sSQL As String = ""
+        Dim oValues() As Object
 
         For Each dr As DataRow In pdtPackHist.Rows
             sSQL = ""
+            oValues = {}
             Select Case dr.RowState
                 Case DataRowState.Added
                     dr.Item("create_by") = psCreateBy
@@ -22,20 +24,26 @@ Partial Public Class clsPayment
                     sSQL &= " packHist_packDtl_name_tc, packHist_packDtl_name_sc, packHist_packDtl_name_en,  "
                     sSQL &= " packHist_used, packHist_used_pay_id, location_id, "
                     sSQL &= " create_by, create_dt, update_by, update_dt)  "
-                    sSQL += " VALUES ('" & dr.Item("packHist_pat_id").ToString & "', '" & dr.Item("packHist_reg_id").ToString & "', '" _
-                            & IIf(dr.Item("packHist_pay_id").ToString = "", psSavePayNo, dr.Item("packHist_pay_id").ToString) & "',  "
-                    sSQL &= " '" & dr.Item("packHist_pack_id").ToString & "', '" & dr.Item("packHist_packDtl_id").ToString & "',  "
-                    sSQL += " '" & dr.Item("packHist_pack_name_tc") & "', '" & dr.Item("packHist_pack_name_sc") & "', '" & dr.Item("packHist_pack_name_en") & "',  "
-                    sSQL += " '" & dr.Item("packHist_packDtl_name_tc") & "', '" & dr.Item("packHist_packDtl_name_sc") & "', '" & dr.Item("packHist_packDtl_name_en") & "',  "
-                    sSQL &= " '" & dr.Item("packHist_used").ToString & "', '" & psSavePayNo & "',  '" & dr.Item("location_id").ToString & "',"
-                    sSQL += " '" & dr.Item("create_by") & "', '" & Format(dr.Item("create_dt"), "yyyy/MM/dd HH:mm:ss") & "', '" & psStaffName & "', NOW());"
+                    sSQL += " VALUES (?, ?, ?,  "
+                    sSQL &= " ?, ?,  "
+                    sSQL += " ?, ?, ?,  "
+                    sSQL += " ?, ?, ?,  "
+                    sSQL &= " ?, ?, ?,"
+                    sSQL += " ?, ?, ?, NOW());"
+                    oValues = {dr.Item("packHist_pat_id").ToString, dr.Item("packHist_reg_id").ToString, _
+                               IIf(dr.Item("packHist_pay_id").ToString = "", psSavePayNo, dr.Item("packHist_pay_id").ToString), _
+                               dr.Item("packHist_pack_id").ToString, dr.Item("packHist_packDtl_id").ToString, _
+                               dr.Item("packHist_pack_name_tc"), dr.Item("packHist_pack_name_sc"), dr.Item("packHist_pack_name_en"), _
+                               dr.Item("packHist_packDtl_name_tc"), dr.Item("packHist_packDtl_name_sc"), dr.Item("packHist_packDtl_name_en"), _
+                               dr.Item("packHist_used").ToString, psSavePayNo, dr.Item("location_id").ToString, _
+                               dr.Item("create_by"), Format(dr.Item("create_dt"), "yyyy/MM/dd HH:mm:ss"), psStaffName}
 
                 Case DataRowState.Deleted
                     dr.RejectChanges()
                     sSQL = " DELETE FROM package_history WHERE packHist_id = '" & dr.Item("packHist_id").ToString & "';"
 
             End Select
-            If sSQL <> "" AndAlso Not dbSave.bExNonQuery(sSQL, True, "", "tcma") Then Return False
+            If sSQL <> "" AndAlso Not dbSave.bExNonQuery(New SqlStatement(sSQL, oValues), True, "", "tcma") Then Return False
         Next
 
         Return True
@@ -51,6 +59,8 @@ Partial Public Class clsPayment
             Return lowsClient.NewOrder(psDevice, psOutTradeNo, psBody, pdTotalFee, psAttach, piPostType)
         Catch ex As Exception
             psError = ex.Message
+        Finally
+            lowsClient.Abort()
         End Try
         Return psError
     End Function
@@ -62,6 +72,8 @@ Partial Public Class clsPayment
             Return lowsClient.refund(psDevice, psOutTradeNo, piPostType)
         Catch ex As Exception
             psError = ex.Message
+        Finally
+            lowsClient.Abort()
         End Try
         Return psError
     End Function
@@ -73,6 +85,8 @@ Partial Public Class clsPayment
             Return lowsClient.query(psOutTradeNo)
         Catch ex As Exception
             psError = ex.Message
+        Finally
+            lowsClient.Abort()
         End Try
         Return psError
     End Function

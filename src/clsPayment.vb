@@ -35,16 +35,14 @@ Partial Public Class clsPayment
     Private sCostDoubleFormat As String = "####0.0\0"
 
     ''' <summary>
-    ''' Any failure in here is logged and swallowed, so the object is always created. Fields not
-    ''' reached before the failure keep their declared defaults.
+    ''' Any failure in here is logged and thrown again, so no object is made with the default or
+    ''' partial settings that would give wrong charges.
     ''' </summary>
     Public Sub New(ByVal msLang As String, ByVal piGuard As Integer, Optional ByVal psDBType As String = "0", Optional ByVal pIsChinaVer As Boolean = False, Optional ByVal psCostDoubleFormat As String = "####0.0\0")
         Try
             ' Me is needed because the parameter has the same name as the field and hides it.
             Me.msLang = msLang
             miGuard = piGuard
-            ' Language, guard and database type are set before any query, so they survive a
-            ' database failure. The China-version flag and cost format further down do not.
             dbType = psDBType
 
             '--------------------------------------------Settings Setup--------------------------------------------
@@ -60,8 +58,7 @@ Partial Public Class clsPayment
             ' they need.
             Dim dtTax As DataTable = New Database("SELECT * FROM general_setting WHERE genSet_name like 'tax_%'").DataTable
             ' One matching row is enough to enter this block. Each of the five names must then
-            ' exist, or Select(...)(0) throws. Fields assigned before the missing one keep their
-            ' new values, and the rest keep their defaults.
+            ' exist, or Select(...)(0) throws and the object is not created.
             If dtTax.Rows.Count > 0 Then
                 iTax = CInt(dtTax.Select("genSet_name = 'tax_default'")(0)("genSet_val"))
                 ' Converts the fraction to a percentage with one decimal, then back to Double. For
@@ -76,9 +73,7 @@ Partial Public Class clsPayment
             '--------------------------------------------Payment Setup--------------------------------------------
             isChinaVer = pIsChinaVer
             ' The caller's format is used only for the China version. Every other version gets the
-            ' fixed default, whatever psCostDoubleFormat is. If a database error is thrown
-            ' earlier, this block is skipped, and both isChinaVer and the format stay at their
-            ' defaults even when pIsChinaVer is True.
+            ' fixed default, whatever psCostDoubleFormat is.
             If pIsChinaVer = True Then
                 sCostDoubleFormat = psCostDoubleFormat
             Else
@@ -87,6 +82,7 @@ Partial Public Class clsPayment
             '------------------------------------------------------------------------------------------------------
         Catch ex As Exception
             ErrorLog.errLog(ex, "")
+            Throw
         End Try
     End Sub
 

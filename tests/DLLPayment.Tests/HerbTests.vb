@@ -54,7 +54,10 @@ Public Class HerbTests
         Next
         Dim pay As New clsPayment("tc", 0)
         Dim dvDtl As DataView = pay.RefreshPatPaymentDtl("R1", False).DataView
-        pay.UpdateHerbAmt(pay.RefreshPayment().DataView, dvDtl, PresList({"RX1", 5, 1}).DefaultView, GranulePres().DefaultView, 2, Rows("SELECT * FROM herb"), 0, "L1")
+        Dim dtList As DataTable = PresList({"RX1", 5, 1}, {"RX9", 3, 1})
+        dtList.AcceptChanges()
+        dtList.Rows(1).Delete()
+        pay.UpdateHerbAmt(pay.RefreshPayment().DataView, dvDtl, dtList.DefaultView, GranulePres().DefaultView, 2, Rows("SELECT * FROM herb"), 0, "L1")
         Dim dtDtl As DataTable = dvDtl.Table
         Assert.Equal({50D, 23D, 10D, 20D, 30D, 10D, 15D, 20D}, dtDtl.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("payDtl_amt"))).ToArray)
         Assert.Equal({50D, 23D, 10D, 20D, 30D, 10D, 15D, 20D}, dtDtl.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("payDtl_subtotal"))).ToArray)
@@ -109,11 +112,14 @@ Public Class HerbTests
     Public Sub DayAndCombinedFormulaCharges()
         SeedHerbs()
         Dim pay As New clsPayment("tc", 0)
-        Dim dtList As DataTable = PresList({"RX1", 5, 1}, {"RX2", 2, 0})
-        Assert.Equal(70.0, pay.GetGrdPresDayAmt(dtList, GranulePres(), 10))
-        Assert.Equal(0.0, pay.GetRawPresDayAmt(dtList, GranulePres(), 10))
-        Assert.Equal(7, pay.GetPresDay(dtList))
+        Dim dtList As DataTable = PresList({"RX1", 5, 1}, {"RX2", 2, 0}, {"RX3", 1, 1})
+        Dim dtDtl As DataTable = GranulePres()
+        dtDtl.Rows.Add("RX2", "H3", 0, 10.0, "克", 1.0, 30.0, 10.0, "", 0.0, 0.0, 0.0)
+        Assert.Equal(50.0, pay.GetGrdPresDayAmt(dtList, dtDtl, 10))
+        Assert.Equal(20.0, pay.GetRawPresDayAmt(dtList, dtDtl, 10))
+        Assert.Equal(8, pay.GetPresDay(dtList))
         Assert.Equal(0, pay.GetDispAtSite(dtList, "RX2"))
-        Assert.Equal(50.0, pay.GetPresComboQtyCost(2, 5, PresList({"RX1", 5, 1}), GranulePres(), Rows("SELECT * FROM herb_cost_setting"), Nothing))
+        Assert.Equal(50.0, pay.GetPresComboQtyCost(2, 5, dtList, dtDtl, Rows("SELECT * FROM herb_cost_setting"), Nothing))
+        Assert.Equal(50.0, pay.GetPresDailyCost(2, 1, dtList, dtDtl, Rows("SELECT * FROM herb_cost_setting WHERE location_id = 'L1'")))
     End Sub
 End Class

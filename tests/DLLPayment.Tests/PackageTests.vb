@@ -32,7 +32,7 @@ Public Class PackageTests
     Public Sub PackageHistoryIsAddedRemovedAndSaved()
         Reset()
         SeedRegistration()
-        Exec("INSERT INTO patient_package (patpack_id, pat_id, payGrp_id, patpack_pack_name_tc, patpack_packDtl_name_tc, patpack_used) VALUES ('5', 'P1', 5, '推拿套票', '推拿', 3)")
+        Exec("INSERT INTO patient_package (patpack_id, pat_id, payGrp_id, patpack_pack_name_tc, patpack_packDtl_name_tc, patpack_used) VALUES ('5', 'P1', 5, ?, '推拿', 3)", "Tui Na's 套票")
         AddLine("1001", 1, "套票項目", "PACKAGE", 5, 1, 0, "*", 1, 0, "5")
         Dim pay As New clsPayment("tc", 0)
         Dim dbSave As New Database()
@@ -47,7 +47,7 @@ Public Class PackageTests
         Assert.True(pay.SavePackHist("3001", "P1", "Amy", dtHist, "admin", Now, dbSave))
         dtHist = Rows("SELECT * FROM package_history")
         With dtHist.Rows(0)
-            Assert.Equal({"1001", "5", "1", "推拿套票", "推拿", "1", "3001", "L1", "admin"}, {.Item("packHist_pay_id"), .Item("packHist_pack_id"), .Item("packHist_packDtl_id"),
+            Assert.Equal({"1001", "5", "1", "Tui Na's 套票", "推拿", "1", "3001", "L1", "admin"}, {.Item("packHist_pay_id"), .Item("packHist_pack_id"), .Item("packHist_packDtl_id"),
                          .Item("packHist_pack_name_tc"), .Item("packHist_packDtl_name_tc"), CStr(.Item("packHist_used")), .Item("packHist_used_pay_id"), .Item("location_id"), .Item("create_by")})
         End With
 

@@ -59,6 +59,7 @@ Public Class SaveTests
 
         Assert.True(pay.UpdatePaymentColumnByPayId(dbSave, sPayID, "pay_status", "2"))
         Assert.Equal(2, Scalar("SELECT pay_status FROM payment WHERE pay_id = ?", sPayID))
+        Assert.False(pay.UpdatePaymentColumnByPayId(dbSave, sPayID, "no_such_column", "2"))
         Assert.False(pay.Full_SavePayment(sPayID, "P1", "R1", "S1", "李醫師", "李医师", "Dr Lee", "CMP1", dvList, dtDtl.DefaultView, dvDisct, "admin", Now, dbSave,
                                           "診金", "诊金", "Consultation", False, True))
     End Sub

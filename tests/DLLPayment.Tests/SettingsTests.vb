@@ -7,6 +7,9 @@ Public Class SettingsTests
         Assert.Equal(5.0, pay.iTaxRate)
         Assert.Equal("税", pay.iTaxName_sc)
         Assert.Equal(3.0, pay.dRounding(2.5))
+
+        Reset("tax_default", "1", "tax_rate", "0.05")
+        Assert.ThrowsAny(Of Exception)(Function() New clsPayment("tc", 0))
     End Sub
 
     <Fact>

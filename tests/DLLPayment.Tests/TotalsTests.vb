@@ -16,6 +16,7 @@ Public Class TotalsTests
         AddLine("1001", 3, "醫療劵", "Voucher", 9, 1, -50, "*", 1, -50)
         AddLine("1001", 4, "九折", "DISCOUNT", 1, 1, 0, "*", 0.9, 0)
         AddLine("1001", 5, "減20", "DISCOUNT", 1, 2, 0, "-", 20, 0)
+        AddLine("1001", 6, "藥費", "ITEM", 2, 1, 0, "*", 1, 0)
         Dim dtPres As DataTable = Table("pres_id, pres_day", {"RX1", 5})
         Dim dtPresDtl As DataTable = Table("pres_id, herb_id, presDtl_qty", {"RX1", "H1", 6.0}, {"RX1", "H2", 4.0})
         Dim dtItem As DataTable = Table("herb_id, herb_tax_excluded, herb_disp_cost, herb_weight", {"H1", 1, 10.0, 10.0}, {"H2", 0, 40.0, 100.0})
