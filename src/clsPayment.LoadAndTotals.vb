@@ -13,9 +13,9 @@ Partial Public Class clsPayment
                 GridHelper.addColumn(pgrdPaymentList, "病人姓名", "pat_chi_name", 185, 0, True, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 ' The English name column is visible only when dbType is 0, and the location
                 ' column only when dbType is 1.
-                GridHelper.addColumn(pgrdPaymentList, "病人姓名", "pat_eng_name", 155, 0, IIf(dbType = 0, True, False), True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
+                GridHelper.addColumn(pgrdPaymentList, "病人姓名", "pat_eng_name", 155, 0, dbType = DB_SERVER_TYPE.MSSQL, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "登記醫師", "reg_cmp_name", 120, 0, True, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
-                GridHelper.addColumn(pgrdPaymentList, "配藥地點", "location_name", 185, 0, IIf(dbType = 1, True, False), True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
+                GridHelper.addColumn(pgrdPaymentList, "配藥地點", "location_name", 185, 0, dbType = DB_SERVER_TYPE.MYSQL, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 ' Zero-width hidden columns carry ordering, time and status values in each row
                 ' without showing them.
                 GridHelper.addColumn(pgrdPaymentList, "", "reg_pay_order", 0, 0, False, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
@@ -28,9 +28,9 @@ Partial Public Class clsPayment
                 GridHelper.addColumn(pgrdPaymentList, "病人编号", "pat_id", 125, 0, True, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "诊症编号", "consult_id", 0, 0, False, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "病人姓名", "pat_chi_name", 185, 0, True, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
-                GridHelper.addColumn(pgrdPaymentList, "病人姓名", "pat_eng_name", 155, 0, IIf(dbType = 0, True, False), True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
+                GridHelper.addColumn(pgrdPaymentList, "病人姓名", "pat_eng_name", 155, 0, dbType = DB_SERVER_TYPE.MSSQL, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "登记医师", "reg_cmp_name", 120, 0, True, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
-                GridHelper.addColumn(pgrdPaymentList, "配药地点", "location_name", 185, 0, IIf(dbType = 1, True, False), True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
+                GridHelper.addColumn(pgrdPaymentList, "配药地点", "location_name", 185, 0, dbType = DB_SERVER_TYPE.MYSQL, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "", "reg_pay_order", 0, 0, False, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "", "regStatus_order", 0, 0, False, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "", "reg_start_time", 0, 0, False, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
@@ -43,7 +43,7 @@ Partial Public Class clsPayment
                 GridHelper.addColumn(pgrdPaymentList, "Patient Name", "pat_chi_name", 185, 0, False, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "Patient Name", "pat_eng_name", 185, 0, True, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "CMP", "reg_cmp_name", 120, 0, True, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
-                GridHelper.addColumn(pgrdPaymentList, "Dispensing Location", "location_name", 185, 0, IIf(dbType = 1, True, False), True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
+                GridHelper.addColumn(pgrdPaymentList, "Dispensing Location", "location_name", 185, 0, dbType = DB_SERVER_TYPE.MYSQL, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "", "reg_pay_order", 0, 0, False, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "", "regStatus_order", 0, 0, False, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
                 GridHelper.addColumn(pgrdPaymentList, "", "reg_start_time", 0, 0, False, True, 1, Nothing, DataGridViewContentAlignment.MiddleLeft, Nothing)
