@@ -155,31 +155,31 @@ Partial Public Class clsPayment
                       ByRef plblShdPayAmt As Label,
                       ByVal bPrePaymentMode As Boolean)
         Try
-            Dim uvdtPresList As DataTable = Nothing
-            Dim uvdtPresDtl As DataTable = Nothing
+            Dim dtPresList As DataTable = Nothing
+            Dim dtPresDtl As DataTable = Nothing
 
             If Not pdvPresList Is Nothing Then
-                uvdtPresList = pdvPresList.Table
+                dtPresList = pdvPresList.Table
             End If
 
             If Not pdvPresDetail Is Nothing Then
-                uvdtPresDtl = pdvPresDetail.Table
+                dtPresDtl = pdvPresDetail.Table
             End If
 
             Dim dPayDtlTotal As Double = 0
-            Dim uvdtPayDtl As DataTable = pdvPaytDtl.Table
-            If Not uvdtPayDtl Is Nothing Then
+            Dim dtPayDtl As DataTable = pdvPaytDtl.Table
+            If Not dtPayDtl Is Nothing Then
                 ' Rows of type '醫療劵' are left out of the subtotal and summed separately as the
                 ' voucher amount below.
-                For Each uvdrp As DataRow In uvdtPayDtl.Select("payDtl_type <> '醫療劵'")
-                    If uvdrp.RowState = DataRowState.Deleted Then
+                For Each drPayDtl As DataRow In dtPayDtl.Select("payDtl_type <> '醫療劵'")
+                    If drPayDtl.RowState = DataRowState.Deleted Then
                         Continue For
                     End If
                     ' Prepayment mode totals payDtl_prepaid_amt instead of payDtl_subTotal.
                     If bPrePaymentMode Then
-                        dPayDtlTotal += dRounding(uvdrp.Item("payDtl_prepaid_amt"), False)
+                        dPayDtlTotal += dRounding(drPayDtl.Item("payDtl_prepaid_amt"), False)
                     Else
-                        dPayDtlTotal += dRounding(uvdrp.Item("payDtl_subTotal"), False)
+                        dPayDtlTotal += dRounding(drPayDtl.Item("payDtl_subTotal"), False)
                     End If
                 Next
             End If
@@ -252,7 +252,7 @@ Partial Public Class clsPayment
                             ' '配藥價' take part. CalExcludedAmt covers every prescription, so the
                             ' tax on it is taken once, however many such lines there are.
                             If pdvPayList.Select("payGrp_id = '" & dr.Item("payGrp_id") & "' AND payItem_id = '" & dr.Item("payItem_id") & "'")(0).Item("payItem_type_tc") = "藥費" AndAlso pdvPayList.Select("payGrp_id = '" & dr.Item("payGrp_id") & "' AND payItem_id = '" & dr.Item("payItem_id") & "'")(0).Item("payItem_herb_cost_setting_tc") = "配藥價" Then
-                                dTaxExcludedAmt = dRounding(CalExcludedAmt(uvdtPresList, uvdtPresDtl, pdtItemList) * pdTaxRate / 100, False)
+                                dTaxExcludedAmt = dRounding(CalExcludedAmt(dtPresList, dtPresDtl, pdtItemList) * pdTaxRate / 100, False)
                                 plblTaxExcludedAmt.Text = Format(dRounding(dTaxExcludedAmt, False), sCostDoubleFormat)
                             End If
                         End If
@@ -266,9 +266,9 @@ Partial Public Class clsPayment
                     End If
                 End If
 
-                If Not uvdtPayDtl Is Nothing Then
-                    For Each uvdrv As DataRow In uvdtPayDtl.Select("payDtl_type = '醫療劵'")
-                        dVoucherAmt += uvdrv.Item("payDtl_amt")
+                If Not dtPayDtl Is Nothing Then
+                    For Each drVoucher As DataRow In dtPayDtl.Select("payDtl_type = '醫療劵'")
+                        dVoucherAmt += drVoucher.Item("payDtl_amt")
                     Next
                 Else
                     dVoucherAmt = 0
@@ -404,7 +404,7 @@ Partial Public Class clsPayment
 
     Public Function GetGrdPresDayAmt(ByVal pdtPresList As DataTable, ByVal pdtPresDtl As DataTable, ByVal pdPresDayAmt As Double) As Double
         Try
-            Dim uiDay As Integer = 0
+            Dim iDay As Integer = 0
             For Each drpl As DataRow In pdtPresList.Rows
                 If pdtPresDtl.Select("pres_id = '" & drpl.Item("pres_id") & "'").Length > 0 Then
                     ' Each prescription is judged by the presDtl_dispense of its own first
@@ -413,11 +413,11 @@ Partial Public Class clsPayment
                         Continue For
                     End If
 
-                    uiDay += drpl.Item("pres_day")
+                    iDay += drpl.Item("pres_day")
                 End If
             Next
             ' Days 3 and 4 at 10 per day give 70.
-            Return uiDay * pdPresDayAmt
+            Return iDay * pdPresDayAmt
         Catch ex As Exception
             ErrorLog.errLog(ex, "")
             Return 0
@@ -426,14 +426,14 @@ Partial Public Class clsPayment
 
     Public Function GetRawPresDayAmt(ByVal pdtPresList As DataTable, ByVal pdtPresDtl As DataTable, ByVal pdPresDayAmt As Double) As Double
         Try
-            Dim uiDay As Integer = 0
+            Dim iDay As Integer = 0
             For Each drpl As DataRow In pdtPresList.Rows
                 If pdtPresDtl.Select("pres_id = '" & drpl.Item("pres_id") & "'").Length > 0 Then
                     ' This counts the days that GetGrdPresDayAmt skips: those where the
                     ' prescription's first detail row's flag is 0.
                     If pdtPresDtl.Select("pres_id = '" & drpl.Item("pres_id") & "'")(0).Item("presDtl_dispense") = 0 Then
 
-                        uiDay += drpl.Item("pres_day")
+                        iDay += drpl.Item("pres_day")
                     Else
 
                         Continue For
@@ -441,7 +441,7 @@ Partial Public Class clsPayment
                 End If
 
             Next
-            Return uiDay * pdPresDayAmt
+            Return iDay * pdPresDayAmt
         Catch ex As Exception
             ErrorLog.errLog(ex, "")
             Return 0
@@ -450,17 +450,17 @@ Partial Public Class clsPayment
 
     Public Function GetDispAtSite(ByVal pdtPresList As DataTable, ByVal psPresID As String) As Integer
         Try
-            Dim uiDispAtSite As Integer = 0
+            Dim iDispAtSite As Integer = 0
             ' Returns 0 when the table is Nothing, the ID is empty, or no prescription
             ' matches.
             If Not pdtPresList Is Nothing AndAlso Not String.IsNullOrEmpty(psPresID) Then
                 If pdtPresList.Select("pres_id = '" & psPresID & "'").Length > 0 Then
-                    uiDispAtSite = pdtPresList.Select("pres_id = '" & psPresID & "'")(0).Item("disp_at_site")
+                    iDispAtSite = pdtPresList.Select("pres_id = '" & psPresID & "'")(0).Item("disp_at_site")
                 End If
             Else
-                Return uiDispAtSite
+                Return iDispAtSite
             End If
-            Return uiDispAtSite
+            Return iDispAtSite
         Catch ex As Exception
             ErrorLog.errLog(ex, "")
             Return 0
@@ -469,24 +469,24 @@ Partial Public Class clsPayment
 
     Public Function GetPresDay(ByVal pdtPresList As DataTable, Optional ByVal psPresID As String = "") As Integer
         Try
-            Dim uiDay As Integer = 0
+            Dim iDay As Integer = 0
             If Not pdtPresList Is Nothing Then
                 ' An empty ID sums pres_day over all prescriptions not deleted. Otherwise it
                 ' takes the first match's days, or 0 when none match.
                 If psPresID = "" Then
                     For Each drpl As DataRow In pdtPresList.Rows
                         If drpl.RowState = DataRowState.Deleted Then Continue For
-                        uiDay += drpl.Item("pres_day")
+                        iDay += drpl.Item("pres_day")
                     Next
                 Else
                     If pdtPresList.Select("pres_id = '" & psPresID & "'").Length > 0 Then
-                        uiDay = pdtPresList.Select("pres_id = '" & psPresID & "'")(0).Item("pres_day")
+                        iDay = pdtPresList.Select("pres_id = '" & psPresID & "'")(0).Item("pres_day")
                     End If
                 End If
             End If
 
 
-            Return uiDay
+            Return iDay
         Catch ex As Exception
             ErrorLog.errLog(ex, "")
             Return 0
