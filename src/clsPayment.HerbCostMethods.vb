@@ -102,21 +102,15 @@ Partial Public Class clsPayment
     Public Function GetPresComboQtyCost(ByVal piPayGrpID As Integer, ByVal piMethodID As Integer, ByVal pdtPresList As DataTable, ByVal pdtPresDetail As DataTable, _
                                         ByVal pdtPresPay As DataTable, ByVal pdtItemList As DataTable) As Double
         Dim dSum As Double = 0
-        Dim sherb_id As String = ""
         Dim comboQty As Double
         Dim dtTemp As DataTable = GetdtRange(pdtPresPay, piPayGrpID, piMethodID, 1, "combo_qty")
 
-        'Account For Wildcard 2014.11.03
-        Dim WildcardList As New ArrayList
-
         For Each r As DataRow In pdtPresList.Rows
             ' Deleted prescriptions and those with no detail rows are skipped, as in
-            ' GetPresDailyCost, because the herb lookup below indexes the first match.
+            ' GetPresDailyCost.
             If r.RowState = DataRowState.Deleted OrElse pdtPresDetail.Select("pres_id = '" & r("pres_id") & "'").Length = 0 Then
                 Continue For
             End If
-            'Account For Wildcard
-            sherb_id = (pdtPresDetail.Select("pres_id = '" & r("pres_id") & "'"))(0).Item("herb_id")
 
             ' Only detail rows marked 複 count as combined formulas. A prescription with none adds
             ' nothing.
@@ -322,10 +316,9 @@ Partial Public Class clsPayment
                         End If
                     Next
                 Next
-                Dim dTotalOtherCost As Double = 0
                 ' Only the byUnit mode is rounded, to one decimal; the byDay total is returned
                 ' unrounded.
-                Return Math.Round((dTotalHerbCost + dTotalOtherCost), 1)
+                Return Math.Round(dTotalHerbCost, 1)
             Catch ex As Exception
                 ErrorLog.errLog(ex, "")
                 Return 0

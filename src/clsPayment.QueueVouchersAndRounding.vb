@@ -140,8 +140,6 @@ Partial Public Class clsPayment
         Try
 
 
-            Dim iStatusID As Integer = 0
-            Dim sUpdateBy As String
             Dim db As New Database
             db = GetTempStatusID(psRegNo)
             If db.DataView.Count > 0 Then
