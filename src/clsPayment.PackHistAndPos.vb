@@ -54,40 +54,40 @@ Partial Public Class clsPayment
 #End Region
     Public Function NewOrder(ByVal psDevice As String, ByVal psOutTradeNo As String, ByVal psBody As String, ByVal pdTotalFee As String, ByVal psAttach As String, ByVal piPostType As Integer) As String
         Dim lowsClient As New WPosServiceRef.PosServiceSoapClient
-        Dim psError As String = String.Empty
+        Dim sError As String = String.Empty
         Try
             Return lowsClient.NewOrder(psDevice, psOutTradeNo, psBody, pdTotalFee, psAttach, piPostType)
         Catch ex As Exception
-            psError = ex.Message
+            sError = ex.Message
         Finally
             lowsClient.Abort()
         End Try
-        Return psError
+        Return sError
     End Function
 
     Public Function Refund(ByVal psDevice As String, ByVal psOutTradeNo As String, ByVal piPostType As Integer) As String
         Dim lowsClient As New WPosServiceRef.PosServiceSoapClient
-        Dim psError As String = String.Empty
+        Dim sError As String = String.Empty
         Try
             Return lowsClient.refund(psDevice, psOutTradeNo, piPostType)
         Catch ex As Exception
-            psError = ex.Message
+            sError = ex.Message
         Finally
             lowsClient.Abort()
         End Try
-        Return psError
+        Return sError
     End Function
 
     Public Function QueryOrderStatus(ByVal psOutTradeNo As String) As String
         Dim lowsClient As New WPosServiceRef.PosServiceSoapClient
-        Dim psError As String = String.Empty
+        Dim sError As String = String.Empty
         Try
             Return lowsClient.query(psOutTradeNo)
         Catch ex As Exception
-            psError = ex.Message
+            sError = ex.Message
         Finally
             lowsClient.Abort()
         End Try
-        Return psError
+        Return sError
     End Function
 End Class
