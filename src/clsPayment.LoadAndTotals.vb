@@ -120,11 +120,11 @@ Partial Public Class clsPayment
     Public Function GetConsultWithPresDay(ByVal piPayGrpID As Integer, ByVal piPayItemID As Integer) As Double
         Try
             Dim herb_day As String
-            Dim numb As Integer = 0
+            Dim iHerbDay As Integer = 0
             herb_day = db.sExReader(clsSQL.GetConsultWithPresDay(piPayGrpID, piPayItemID), "payItem_herb_day")
             ' A value that is not a whole number, such as "2.5", returns 0, as does any
             ' failure. "3" returns 3.
-            If Integer.TryParse(herb_day, numb) = True Then
+            If Integer.TryParse(herb_day, iHerbDay) = True Then
                 Return CDbl(db.sExReader(clsSQL.GetConsultWithPresDay(piPayGrpID, piPayItemID), "payItem_herb_day"))
             Else
                 Return 0
@@ -293,15 +293,15 @@ Partial Public Class clsPayment
 
     Public Function CalPayAmt(ByVal dvPaymentDtl As DataView) As Double
         Try
-            Dim dDouble As Double = 0
+            Dim dTotal As Double = 0
             Dim dvRowView As DataRowView
             ' Voucher rows are included here, unlike in CalPaySubTotal.
             For q As Integer = 0 To dvPaymentDtl.Count - 1
                 dvRowView = dvPaymentDtl.Item(q)
-                dDouble += dvRowView.Item("payDtl_amt")
+                dTotal += dvRowView.Item("payDtl_amt")
                 dvRowView = Nothing
             Next
-            Return dDouble
+            Return dTotal
         Catch ex As Exception
             ErrorLog.errLog(ex, "")
             Return 0
@@ -310,7 +310,7 @@ Partial Public Class clsPayment
 
     Public Function CalPaySubTotal(ByVal dvPaymentDtl As DataView) As Double
         Try
-            Dim dDouble As Double = 0
+            Dim dTotal As Double = 0
             Dim dvRowView As DataRowView
             For q As Integer = 0 To dvPaymentDtl.Count - 1
                 dvRowView = dvPaymentDtl.Item(q)
@@ -318,10 +318,10 @@ Partial Public Class clsPayment
                 If dvRowView.Item("payDtl_class") = "Voucher" Then
                     Continue For
                 End If
-                dDouble += dvRowView.Item("payDtl_subtotal")
+                dTotal += dvRowView.Item("payDtl_subtotal")
                 dvRowView = Nothing
             Next
-            Return dRounding(dDouble, False)
+            Return dRounding(dTotal, False)
         Catch ex As Exception
             ErrorLog.errLog(ex, "")
             Return 0
@@ -330,9 +330,9 @@ Partial Public Class clsPayment
 
     Public Function CalDisctSubTotal(ByVal pdvPaymentDtl As DataView, ByRef pdvDiscountDtl As DataView, Optional ByRef plblPaymentDtlTotal As Label = Nothing, Optional plblVoucher As Label = Nothing) As Double
         Try
-            Dim dDouble As Double = CalPaySubTotal(pdvPaymentDtl)
+            Dim dTotal As Double = CalPaySubTotal(pdvPaymentDtl)
             If Not plblPaymentDtlTotal Is Nothing Then
-                plblPaymentDtlTotal.Text = Format(dDouble, sCostDoubleFormat)
+                plblPaymentDtlTotal.Text = Format(dTotal, sCostDoubleFormat)
             End If
             ' Each discount applies to the running total left by the rows before it, so the
             ' order of the discount rows changes the result.
@@ -341,11 +341,11 @@ Partial Public Class clsPayment
 
                     If .Item("payDtl_formula").ToString.IndexOf("*") > -1 Then
                         'percentage concession
-                        .Item("payDtl_subtotal") = Format(dDouble * (1 - .Item("payDtl_val")), "-" + sCostDoubleFormat)
+                        .Item("payDtl_subtotal") = Format(dTotal * (1 - .Item("payDtl_val")), "-" + sCostDoubleFormat)
                     ElseIf .Item("payDtl_formula").ToString.IndexOf("-") > -1 Then
                         'fix amount concession
-                        If dDouble - .Item("payDtl_val") < 0 Then
-                            .Item("payDtl_subtotal") = Format(dDouble, "-" + sCostDoubleFormat)
+                        If dTotal - .Item("payDtl_val") < 0 Then
+                            .Item("payDtl_subtotal") = Format(dTotal, "-" + sCostDoubleFormat)
                         Else
                             .Item("payDtl_subtotal") = Format(.Item("payDtl_val"), "-" + sCostDoubleFormat)
                         End If
@@ -353,15 +353,15 @@ Partial Public Class clsPayment
                     .Item("payDtl_subtotal") = Format(dRounding(.Item("payDtl_subtotal"), True), sCostDoubleFormat)
                     ' The subtotal is stored negative, so subtracting its negation lowers the
                     ' running total.
-                    dDouble -= (-.Item("payDtl_subtotal"))
+                    dTotal -= (-.Item("payDtl_subtotal"))
                 End With
             Next
             ' The voucher label's text is converted to a number and subtracted. Non-numeric
             ' text makes the method log and return 0.
             If Not plblVoucher Is Nothing Then
-                dDouble -= plblVoucher.Text
+                dTotal -= plblVoucher.Text
             End If
-            Return dRounding(dDouble, False)
+            Return dRounding(dTotal, False)
         Catch ex As Exception
             ErrorLog.errLog(ex, "")
             Return 0
@@ -370,20 +370,20 @@ Partial Public Class clsPayment
 
     Public Function CalNetAmtBeforeTax(ByVal pdvPaymentDtl As DataView, ByRef pdvDiscountDtl As DataView, Optional ByRef plblPaymentDtlTotal As Label = Nothing) As Double
         Try
-            Dim dDouble As Double = CalPaySubTotal(pdvPaymentDtl)
+            Dim dTotal As Double = CalPaySubTotal(pdvPaymentDtl)
             If Not plblPaymentDtlTotal Is Nothing Then
-                plblPaymentDtlTotal.Text = Format(dDouble, sCostDoubleFormat)
+                plblPaymentDtlTotal.Text = Format(dTotal, sCostDoubleFormat)
             End If
             For q As Integer = 0 To pdvDiscountDtl.Count - 1
                 With pdvDiscountDtl.Item(q)
 
                     If .Item("payDtl_formula").ToString.IndexOf("*") > -1 Then
                         'percentage concession
-                        .Item("payDtl_subtotal") = Format(dDouble * (1 - .Item("payDtl_val")), "-" + sCostDoubleFormat)
+                        .Item("payDtl_subtotal") = Format(dTotal * (1 - .Item("payDtl_val")), "-" + sCostDoubleFormat)
                     ElseIf .Item("payDtl_formula").ToString.IndexOf("-") > -1 Then
                         'fix amount concession
-                        If dDouble - .Item("payDtl_val") < 0 Then
-                            .Item("payDtl_subtotal") = Format(dDouble, "-" + sCostDoubleFormat)
+                        If dTotal - .Item("payDtl_val") < 0 Then
+                            .Item("payDtl_subtotal") = Format(dTotal, "-" + sCostDoubleFormat)
                         Else
                             .Item("payDtl_subtotal") = Format(.Item("payDtl_val"), "-" + sCostDoubleFormat)
                         End If
@@ -391,11 +391,11 @@ Partial Public Class clsPayment
                     ' Unlike CalDisctSubTotal, this rounds with False, and vouchers are not
                     ' subtracted.
                     .Item("payDtl_subtotal") = Format(dRounding(.Item("payDtl_subtotal"), False), sCostDoubleFormat)
-                    dDouble -= (-.Item("payDtl_subtotal"))
+                    dTotal -= (-.Item("payDtl_subtotal"))
                 End With
             Next
 
-            Return dRounding(dDouble, False)
+            Return dRounding(dTotal, False)
         Catch ex As Exception
             ErrorLog.errLog(ex, "")
             Return 0
