@@ -214,11 +214,11 @@ Partial Public Class clsPayment
                 Dim dMaxItem As Double = CDbl(getPresPayVal(pdtPresPay, piPayGrpID, 6, 1, "no_of_item"))
                 Dim dExtraCost_Item As Double = CDbl(getPresPayVal(pdtPresPay, piPayGrpID, 6, 1, "no_of_item_amt"))   'Per item
 
-                Dim dCount As Integer = pdtPresDtl.Select("pres_id = '" & dr("pres_id") & "' AND presDtl_dispense = '1'").Length
+                Dim iCount As Integer = pdtPresDtl.Select("pres_id = '" & dr("pres_id") & "' AND presDtl_dispense = '1'").Length
 
                 ' Each item beyond the limit is charged per day. For example, a limit of 10, 13
                 ' items, 2.0 per item and 5 days give (13 - 10) * 2.0 * 5 = 30.
-                If dCount > dMaxItem Then dTotalExtraCost += ((dCount - dMaxItem) * dExtraCost_Item * GetPresDay(pdtPresList, dr("pres_id")))
+                If iCount > dMaxItem Then dTotalExtraCost += ((iCount - dMaxItem) * dExtraCost_Item * GetPresDay(pdtPresList, dr("pres_id")))
             End If
 
             '草藥
@@ -226,9 +226,9 @@ Partial Public Class clsPayment
                 Dim dMaxItem As Double = CDbl(getPresPayVal(pdtPresPay, piPayGrpID, 6, 0, "no_of_item"))
                 Dim dExtraCost_Item As Double = CDbl(getPresPayVal(pdtPresPay, piPayGrpID, 6, 0, "no_of_item_amt"))   'Per item
 
-                Dim dCount As Integer = pdtPresDtl.Select("pres_id = '" & dr("pres_id") & "' AND presDtl_dispense = '0'").Length
+                Dim iCount As Integer = pdtPresDtl.Select("pres_id = '" & dr("pres_id") & "' AND presDtl_dispense = '0'").Length
 
-                If dCount > dMaxItem Then dTotalExtraCost += ((dCount - dMaxItem) * dExtraCost_Item * GetPresDay(pdtPresList, dr("pres_id")))
+                If iCount > dMaxItem Then dTotalExtraCost += ((iCount - dMaxItem) * dExtraCost_Item * GetPresDay(pdtPresList, dr("pres_id")))
             End If
 
         Next
